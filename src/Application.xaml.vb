@@ -1,0 +1,6 @@
+''' <summary>
+''' No startup code; the first window comes from StartupUri in Application.xaml.
+''' </summary>
+Public Class Application
+
+End Class
