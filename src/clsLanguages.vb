@@ -6,6 +6,11 @@ Public Class clsLanguages
 
   Public Shared LanguageList As Dictionary(Of String, StructLang)
 
+  ''' <summary>
+  ''' The copy that SaveState takes and RestoreState puts back.
+  ''' </summary>
+  Private Shared SavedList As Dictionary(Of String, StructLang)
+
 
   Public Structure StructLang
     Dim Language As String
@@ -59,7 +64,7 @@ Public Class clsLanguages
     End Try
   End Function
 
-  Private Shared Sub Save()
+  Public Shared Sub Save()
     Try
       Dim json As String = JsonConvert.SerializeObject(LanguageList, Formatting.Indented)
 
@@ -67,6 +72,62 @@ Public Class clsLanguages
     Catch ex As Exception
       clsError.ShowError(ex)
     End Try
+  End Sub
+
+  ''' <summary>
+  ''' Added languages are never built in. Dictionary.Add throws on a name that is already there,
+  ''' and the caller shows the error.
+  ''' </summary>
+  Public Shared Sub Add(Checked As Boolean, Language As String, Characters As String)
+    Dim struct As New StructLang
+    With struct
+      .Language = Language
+      .Characters = Characters
+      .Checked = Checked
+      .[Static] = False
+    End With
+
+    LanguageList.Add(struct.Language, struct)
+  End Sub
+
+  Public Shared Sub Clear()
+    LanguageList.Clear()
+  End Sub
+
+  ''' <summary>
+  ''' A built-in language stays.
+  ''' </summary>
+  Public Shared Sub Remove(Language As String)
+    If LanguageList(Language).[Static] = False Then
+      LanguageList.Remove(Language)
+    End If
+  End Sub
+
+  ''' <summary>
+  ''' The entry is added under the new name before the old one goes, so a name that is already
+  ''' there throws and nothing is lost. Tick, characters and [Static] stay.
+  ''' </summary>
+  Public Shared Sub Rename(OldName As String, NewName As String)
+    Dim struct As StructLang = LanguageList(OldName)
+    struct.Language = NewName
+
+    LanguageList.Add(NewName, struct)
+    LanguageList.Remove(OldName)
+  End Sub
+
+  ''' <summary>
+  ''' StructLang is a value type, so a new dictionary over the same entries is a full copy.
+  ''' </summary>
+  Public Shared Sub SaveState()
+    SavedList = New Dictionary(Of String, StructLang)(LanguageList)
+  End Sub
+
+  ''' <summary>
+  ''' Saved too, since Reset has already written the built-in languages to the file.
+  ''' </summary>
+  Public Shared Sub RestoreState()
+    LanguageList = New Dictionary(Of String, StructLang)(SavedList)
+    Save()
   End Sub
 
   Private Shared Sub AddLang(Language As String, Characters As String)
