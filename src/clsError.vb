@@ -4,13 +4,8 @@ Public Class clsError
     ' Any failure while building or showing the detailed message falls through to the plain
     ' message in the Catch.
     Try
-      Dim msg As String = "Exception Message: " & ex.Message
-      If ex.InnerException IsNot Nothing Then
-        msg &= vbCrLf & "Inner message: " & ex.InnerException.Message
-      End If
-      msg &= vbCrLf & vbCrLf & "Stack Trace: " & vbCrLf & ex.StackTrace
-
-      MessageBox.Show(msg, "Exception Error", MessageBoxButton.OK, MessageBoxImage.Error)
+      Dim win As New winError(ex)
+      win.ShowDialog()
 
     Catch
       MessageBox.Show("Sorry an ERROR occurred.", "Exception Error", MessageBoxButton.OK, MessageBoxImage.Error)

@@ -26,7 +26,7 @@ Public Class clsWindowPosition
 
   End Structure
 
-  Public Shared WindowPos As Dictionary(Of String, clsWindowPosition)
+  Public Shared WindowPos As New Dictionary(Of String, clsWindowPosition)
 
   Public Shared Sub LoadPos()
     Try
