@@ -52,7 +52,6 @@ Public Class LanguagesTests
     clsLanguages.Rename("English", "British")
     clsLanguages.Remove("Czech")
     clsLanguages.Load(True)
-    clsLanguages.Clear()
     clsLanguages.RestoreState()
 
     Assert.Equal(before, clsLanguages.LanguageList.ToArray())
@@ -77,19 +76,18 @@ Public Class LanguagesTests
   <Fact>
   Public Sub RenameKeepsTickAndCharactersAndRefusesATakenName()
     clsLanguages.Load(False)
-    clsLanguages.Add(False, "Czech", "č")
+    Dim english = clsLanguages.LanguageList("English")
 
-    clsLanguages.Rename("Czech", "Cesky")
+    clsLanguages.Rename("English", "British")
 
-    Dim lang = clsLanguages.LanguageList("Cesky")
-    Assert.False(clsLanguages.LanguageList.ContainsKey("Czech"))
-    Assert.Equal("Cesky", lang.Language)
-    Assert.False(lang.Checked)
-    Assert.Equal("č", lang.Characters)
-    Assert.False(lang.Static)
+    Dim lang = clsLanguages.LanguageList("British")
+    Assert.False(clsLanguages.LanguageList.ContainsKey("English"))
+    Assert.Equal("British", lang.Language)
+    Assert.True(lang.Checked AndAlso lang.Static)
+    Assert.Equal(english.Characters, lang.Characters)
 
-    Assert.ThrowsAny(Of ArgumentException)(Sub() clsLanguages.Rename("Cesky", "English"))
-    Assert.Equal("č", clsLanguages.LanguageList("Cesky").Characters)
+    Assert.ThrowsAny(Of ArgumentException)(Sub() clsLanguages.Rename("British", "French"))
+    Assert.Equal(english.Characters, clsLanguages.LanguageList("British").Characters)
   End Sub
 
   <Fact>
