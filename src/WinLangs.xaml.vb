@@ -9,6 +9,11 @@ Public Class WinLangs
         Me.DialogResult = False
     End Sub
 
+    Private Sub WinLangs_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        ' The close button leaves DialogResult unset; it cancels as btnCancel does.
+        If Me.DialogResult Is Nothing Then clsLanguages.RestoreState()
+    End Sub
+
     Private Sub btnOK_Click(sender As Object, e As RoutedEventArgs) Handles btnOK.Click
         Try
             Dim chk As CheckBox
@@ -41,6 +46,7 @@ Public Class WinLangs
             strNew = InputBox("Name of new language?")
             ' InputBox returns an empty string on Cancel, so blank names are ignored.
             If strNew.Trim <> String.Empty Then
+                KeepGridState()
                 clsLanguages.Add(False, strNew, String.Empty)
                 LoadLanguages()
             End If
@@ -55,6 +61,7 @@ Public Class WinLangs
             ' Tag holds the language name set in LoadLanguages.
             strLang = CType(sender.tag, String)
             If MessageBox.Show($"Remove language {strLang}?", "DpCharTool", MessageBoxButton.YesNo, MessageBoxImage.Question) = MessageBoxResult.Yes Then
+                KeepGridState()
                 clsLanguages.Remove(strLang)
                 LoadLanguages()
             End If
@@ -72,6 +79,7 @@ Public Class WinLangs
             strOld = CType(sender.tag, String)
             Me.Topmost = False
             strNew = InputBox($"New name for language {strOld}?")
+            KeepGridState()
             If strNew.Trim <> String.Empty Then
                 clsLanguages.Rename(strOld, strNew)
             End If
@@ -80,6 +88,22 @@ Public Class WinLangs
         Catch ex As Exception
             clsError.ShowError(ex)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Puts the grid's ticks and characters into clsLanguages, so that LoadLanguages keeps them.
+    ''' Index ii is the check box and ii + 1 its text box, as in btnOK_Click.
+    ''' </summary>
+    Private Sub KeepGridState()
+        Dim chk As CheckBox
+        Dim lang As clsLanguages.StructLang
+        For ii As Integer = 0 To grdLang.Children.Count - 1 Step 2
+            chk = CType(grdLang.Children(ii), CheckBox)
+            lang = clsLanguages.LanguageList(CStr(chk.Content))
+            lang.Checked = chk.IsChecked.Value
+            lang.Characters = CType(grdLang.Children(ii + 1), TextBox).Text
+            clsLanguages.LanguageList(CStr(chk.Content)) = lang
+        Next
     End Sub
 
     Private Sub LoadLanguages()

@@ -9,8 +9,7 @@ Public Class clsWindowPosition
   Private Const FileName As String = "WindowPos.json"
 
   ''' <summary>
-  ''' HighX holds the saved height and HighY the saved width. SetWindowPos applies them as MaxHeight
-  ''' and MaxWidth.
+  ''' HighX holds the window's MaxHeight and HighY its MaxWidth. SetWindowPos applies them again.
   ''' </summary>
   Public HighX As Double
   Public HighY As Double
@@ -42,6 +41,8 @@ Public Class clsWindowPosition
       End If
 
     Catch ex As Exception
+      ' An unreadable file leaves no saved places, and the next save writes it anew.
+      WindowPos = New Dictionary(Of String, clsWindowPosition)
       clsError.ShowError(ex)
     End Try
   End Sub
@@ -70,11 +71,11 @@ Public Class clsWindowPosition
       ' MaxHeight defaults to infinity, so this holds unless a window sets it to zero. The same
       ' goes for MaxWidth below.
       If Win.MaxHeight > 0 Then
-        winpos.HighX = winpos.Height
+        winpos.HighX = Win.MaxHeight
       End If
 
       If Win.MaxWidth > 0 Then
-        winpos.HighY = winpos.Width
+        winpos.HighY = Win.MaxWidth
       End If
 
       Save()

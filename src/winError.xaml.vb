@@ -54,9 +54,10 @@ Public Class winError
             Dim strMessage As String
             strReceiver = "developer@mail.example"
             strSubject = $"Error in {txtProgram.Text}"
-            ' %0D%0A is the URL-encoded CR LF that keeps the line breaks in the mailto body.
-            strMessage = $"{txtProgram.Text} ver. {txtVersion.Text}%0D%0ATime: {txtTime.Text}%0D%0AOS: {txtOS.Text}%0D%0A%0D%0A{txtError.Text.Replace(vbCrLf, "%0D%0A")}"
-            Process.Start($"mailto:{strReceiver}?subject={strSubject}&body={strMessage}")
+            ' Uri.EscapeDataString encodes the line breaks and any & # % ? in the text, so the mailto
+            ' link carries the whole report.
+            strMessage = $"{txtProgram.Text} ver. {txtVersion.Text}{vbCrLf}Time: {txtTime.Text}{vbCrLf}OS: {txtOS.Text}{vbCrLf}{vbCrLf}{txtError.Text}"
+            Process.Start($"mailto:{strReceiver}?subject={Uri.EscapeDataString(strSubject)}&body={Uri.EscapeDataString(strMessage)}")
         Catch ex As Exception
             MessageBox.Show("Unable to create email")
         Finally
