@@ -70,9 +70,9 @@ Class MainWindow
       cboLanguage.Items.Clear()
       wrpChars.Children.Clear()
 
-      For Each kvp As clsLanguages.StructLang In clsLanguages.LanguageList.Values
-        If kvp.Checked Then
-          cboLanguage.Items.Add(kvp.Language)
+      For Each lang As clsLanguages.StructLang In clsLanguages.LanguageList.Values
+        If lang.Checked Then
+          cboLanguage.Items.Add(lang.Language)
         End If
       Next
 
