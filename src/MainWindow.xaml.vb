@@ -171,13 +171,13 @@ Class MainWindow
     Try
       ' Topmost is turned off so this window cannot cover the dialog, and it is restored
       ' afterwards.
-      Dim Top As Boolean = Me.Topmost
+      Dim blTopmost As Boolean = Me.Topmost
       Me.Topmost = False
 
       Dim win As New winAbout
       win.ShowDialog()
 
-      Me.Topmost = Top
+      Me.Topmost = blTopmost
 
     Catch ex As Exception
       clsError.ShowError(ex)
