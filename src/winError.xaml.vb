@@ -1,5 +1,3 @@
-Imports System.ComponentModel
-Imports System.Runtime.InteropServices
 Imports System.Text
 Imports System.Windows
 
